@@ -499,6 +499,10 @@ Partial Friend Class Form_main
 		AboutBox1.Show()
 	End Sub
 
+	Private Sub Cmd_Part_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Cmd_Part.Click
+		mnuhelp_About_Click(sender, e)
+	End Sub
+
 	Private Sub 全て選択ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 全て選択ToolStripMenuItem.Click
 		FormSet.Chk_Fra_All()
 	End Sub

@@ -445,6 +445,75 @@ Partial Class Form_main
 
     End Sub
 
+    '▼選択範囲の数値を合計する
+    Sub Grid_SUM(ByVal Grid As DataGridView)
+        Dim Total As Decimal = 0
+        ' Cells that are not numbers are skipped.
+        For Each Cel As DataGridViewCell In Grid.SelectedCells
+            If IsNumeric(Cel.Value) Then Total = Total + CDec(Cel.Value)
+        Next
+        Clipboard.SetText(CStr(Total))
+        MsgBox("選択範囲の合計：" & Total & vbCr & "クリップボードへコピーしました。", vbInformation, "範囲を集計")
+    End Sub
+
+    '▼選択セルの列幅を変更する
+    Sub Grid_Colsel_Width(ByVal Grid As DataGridView)
+        Dim Wid As String = InputBox("列幅を入力してください（ピクセル）", "列幅", Grid.CurrentCell.OwningColumn.Width)
+        ' Cancel gives "", which is not a number either.
+        If Not IsNumeric(Wid) Then Exit Sub
+        For Each Cel As DataGridViewCell In Grid.SelectedCells
+            Cel.OwningColumn.Width = CInt(Wid)
+        Next
+    End Sub
+
+    '▼行毎に選択セルの文字を結合してコピー
+    Sub Grid_Cel_Comb(ByVal Grid As DataGridView)
+        Clipboard.SetText(Sel_Join(Grid, ""))
+    End Sub
+
+    '▼行毎に選択セルを「x,y,z」として結合してコピー
+    Sub Grid_Cel_Comb_XYZ(ByVal Grid As DataGridView)
+        Clipboard.SetText(Sel_Join(Grid, ","))
+    End Sub
+
+    ' One line per row that holds selected cells, their texts joined left to right with Sep.
+    Private Function Sel_Join(ByVal Grid As DataGridView, ByVal Sep As String) As String
+        Dim Rows As New SortedDictionary(Of Integer, SortedDictionary(Of Integer, String))
+        For Each Cel As DataGridViewCell In Grid.SelectedCells
+            If Not Rows.ContainsKey(Cel.RowIndex) Then Rows.Add(Cel.RowIndex, New SortedDictionary(Of Integer, String))
+            Rows(Cel.RowIndex).Add(Cel.ColumnIndex, CStr(Cel.Value))
+        Next
+        Return Join(Rows.Values.Select(Function(Row) Join(Row.Values.ToArray, Sep)).ToArray, vbCrLf)
+    End Function
+
+    '▼掛け算して丸めてコピー
+    Sub Grid_Cel_Cal(ByVal Grid As DataGridView)
+        Sel_Copy(Grid, CDec(Val(Cmb_Kake.Text)))
+    End Sub
+
+    '▼丸めてコピー
+    Sub Grid_Cel_Maru(ByVal Grid As DataGridView)
+        Sel_Copy(Grid, 1)
+    End Sub
+
+    ' Copies the selected rectangle as GridCpy does (tab between columns, CrLf between rows), each
+    ' numeric cell times Kake and rounded to Cmb_Maru decimals; cells outside the selection are empty.
+    Private Sub Sel_Copy(ByVal Grid As DataGridView, ByVal Kake As Decimal)
+        Dim Keta As Integer = Val(Cmb_Maru.Text)
+        Dim Cels = Grid.SelectedCells.Cast(Of DataGridViewCell)()
+        Dim Lines As New List(Of String)
+        For Row As Integer = Cels.Min(Function(c) c.RowIndex) To Cels.Max(Function(c) c.RowIndex)
+            Dim Vals As New List(Of String)
+            For Col As Integer = Cels.Min(Function(c) c.ColumnIndex) To Cels.Max(Function(c) c.ColumnIndex)
+                Dim Val1 As Object = If(Grid(Col, Row).Selected, Grid(Col, Row).Value, "")
+                If IsNumeric(Val1) Then Val1 = Math.Round(CDec(Val1) * Kake, Keta, MidpointRounding.AwayFromZero)
+                Vals.Add(CStr(Val1))
+            Next
+            Lines.Add(Join(Vals.ToArray, vbTab))
+        Next
+        Clipboard.SetText(Join(Lines.ToArray, vbCrLf))
+    End Sub
+
 
     '▼ラジオボタンの文字色
     Sub RadON(ByVal But As RadioButton)
@@ -467,6 +536,52 @@ Partial Class Form_main
         End If
 
     End Sub
+    ' The four frames of items to extract.
+    Private Function Chk_Frames() As GroupBox()
+        Return {Fra_Ext_chk, Fra_length_Option, Fra_XYZ_Option, Fra_AREA_Option}
+    End Function
+
+    '▼対象選択の設定 チェックボタンの文字色がチェックに従う
+    Private Sub Obj_cond()
+        For Each Fra As GroupBox In Chk_Frames()
+            For Each Chk As CheckBox In Fra.Controls
+                chkON(Chk)
+                AddHandler Chk.CheckedChanged, Sub(sender As Object, e As EventArgs) chkON(sender)
+            Next
+        Next
+    End Sub
+
+    ' The check boxes whose state Extract.ini keeps.
+    Private Function Ini_Chks() As List(Of CheckBox)
+        Dim Chks As New List(Of CheckBox) From {Chk_copy_ON, Chk_mixtext, Chk_Ext_ketu, Chk_Ext_UCS, Chk_Ext_inside, Chk_Dim_Mea, Chk_Ext_Zuketu, Chk_Zu_Draw}
+        For Each Fra As GroupBox In Chk_Frames()
+            Chks.AddRange(Fra.Controls.OfType(Of CheckBox))
+        Next
+        Return Chks
+    End Function
+
+    '▼動作条件を読み込む(Extract.ini)
+    Sub set_ini()
+        Dim IniPath As String = Application.StartupPath & "\Extract.ini"
+        ' Without the file the defaults set in Load stay.
+        If Not System.IO.File.Exists(IniPath) Then Exit Sub
+        Dim Chks As List(Of CheckBox) = Ini_Chks()
+        For Each IniLine As String In System.IO.File.ReadAllLines(IniPath)
+            Dim Pair() As String = Split(IniLine, "=")
+            Dim Chk As CheckBox = Chks.Find(Function(c) c.Name = Pair(0))
+            If Chk IsNot Nothing And Pair.Length = 2 Then Chk.CheckState = Val(Pair(1))
+        Next
+    End Sub
+
+    '▼動作条件を保存する(Extract.ini)
+    Sub outset_ini()
+        Dim IniLines As New List(Of String)
+        For Each Chk As CheckBox In Ini_Chks()
+            IniLines.Add(Chk.Name & "=" & CInt(Chk.CheckState))
+        Next
+        System.IO.File.WriteAllLines(Application.StartupPath & "\Extract.ini", IniLines)
+    End Sub
+
 
     '▼抽出項目の色塗
     Sub Ext_cond_set()
@@ -954,5 +1069,27 @@ Partial Class Form_main
         End If
 
     End Sub
+
+    '長さ、座標、面積の項目数 CaseNoはチェックされた数、抽出が選ばれていなければ0
+    Private Sub measu_cond()
+        CaseNo = 0
+        If Opt_Ext_length.Checked Then CaseNo = Chk_Count(Fra_length_Option)
+    End Sub
+
+    Private Sub XYZ_cond()
+        CaseNo = 0
+        If Opt_Ext_XYZ.Checked Then CaseNo = Chk_Count(Fra_XYZ_Option)
+    End Sub
+
+    Private Sub AREA_cond()
+        CaseNo = 0
+        If Opt_Ext_Aria.Checked Then CaseNo = Chk_Count(Fra_AREA_Option)
+    End Sub
+
+    Private Function Chk_Count(ByVal Fra As GroupBox) As Integer
+        For Each Chk As CheckBox In Fra.Controls
+            If Chk.CheckState = CheckState.Checked Then Chk_Count = Chk_Count + 1
+        Next
+    End Function
 
 End Class

@@ -53,7 +53,7 @@ Partial Class Form_main
     Public WithEvents Opt_Ext_Aria As System.Windows.Forms.RadioButton
     Public WithEvents Opt_Ext_length As System.Windows.Forms.RadioButton
     Public WithEvents Opt_Ext_Text As System.Windows.Forms.RadioButton
-    Public WithEvents Lbl_NANKYU As System.Windows.Forms.Label
+    Public WithEvents Lbl_BRABETRA As System.Windows.Forms.Label
     Public WithEvents Lbl_Ext_seido As System.Windows.Forms.Label
     Public WithEvents Fra_condition As System.Windows.Forms.GroupBox
     Public WithEvents Lbl_help As System.Windows.Forms.Label

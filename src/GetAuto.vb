@@ -80,8 +80,8 @@ Module GetAuto
             For Ret As Long = 1 To colWindows.Count
 
                 ' Each entry is a 1-based Collection whose first item is the array {hWnd, class,
-                ' caption}, so Item(1).Item(0) is the window handle.
-                EnumChildWindows(colWindows(Ret).Item(1).Item(0), AddressOf EnumChildWindowsProc, Ret)
+                ' caption}, so Item(1)(0) is the window handle.
+                EnumChildWindows(colWindows(Ret).Item(1)(0), AddressOf EnumChildWindowsProc, Ret)
             Next
             Return colWindows
         End With
