@@ -514,7 +514,6 @@ Partial Class Form_main
         Clipboard.SetText(Join(Lines.ToArray, vbCrLf))
     End Sub
 
-
     '▼ラジオボタンの文字色
     Sub RadON(ByVal But As RadioButton)
 
@@ -536,6 +535,7 @@ Partial Class Form_main
         End If
 
     End Sub
+
     ' The four frames of items to extract.
     Private Function Chk_Frames() As GroupBox()
         Return {Fra_Ext_chk, Fra_length_Option, Fra_XYZ_Option, Fra_AREA_Option}
@@ -581,7 +581,6 @@ Partial Class Form_main
         Next
         System.IO.File.WriteAllLines(Application.StartupPath & "\Extract.ini", IniLines)
     End Sub
-
 
     '▼抽出項目の色塗
     Sub Ext_cond_set()
