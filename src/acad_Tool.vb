@@ -70,20 +70,23 @@ NotRun:
 
     '▼図形を選択(複数) 選択したものは前回の選択セット「P」になる
     Sub SelectWaited()
-        GetSelect = 0
-        On Error Resume Next
-        Dim SSet As Object = AcadApp.ActiveDocument.SelectionSets.Add("EXTRACT")
-        SSet.SelectOnScreen()
-        If SSet.Count > 0 Then GetSelect = 1
-        SSet.Delete()
+        PickObjects(False)
     End Sub
 
     '▼図形を選択(1つ)
     Sub SelectSingleWaited()
+        PickObjects(True)
+    End Sub
+
+    Private Sub PickObjects(ByVal OnlyOne As Boolean)
         GetSelect = 0
         On Error Resume Next
         Dim SSet As Object = AcadApp.ActiveDocument.SelectionSets.Add("EXTRACT")
-        SSet.SelectAtPoint(AcadApp.ActiveDocument.Utility.GetPoint(, "図形を選択:"))
+        If OnlyOne Then
+            SSet.SelectAtPoint(AcadApp.ActiveDocument.Utility.GetPoint(, "図形を選択:"))
+        Else
+            SSet.SelectOnScreen()
+        End If
         If SSet.Count > 0 Then GetSelect = 1
         SSet.Delete()
     End Sub

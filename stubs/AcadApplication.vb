@@ -96,9 +96,9 @@ Public Class AcadDocument
         Dim Lines() As String = File.ReadAllLines(DrawingPath)
         Dim InEntities As Boolean
         For i As Integer = 0 To Lines.Length - 2 Step 2
-            Dim Value As String = Lines(i + 1).Trim()
-            If Lines(i).Trim() <> "0" And Lines(i).Trim() <> "2" Then Continue For
-            If Lines(i).Trim() = "2" Then
+            Dim Code As String = Lines(i).Trim(), Value As String = Lines(i + 1).Trim()
+            If Code <> "0" And Code <> "2" Then Continue For
+            If Code = "2" Then
                 If Value = "ENTITIES" Then InEntities = True
             ElseIf Value = "ENDSEC" Then
                 InEntities = False
