@@ -119,7 +119,7 @@ Module Extract
             ' value line. So even indices are group codes and odd indices are their values.
             Buf = Fileo.readLine
             Lst_BLOCK.Add(Buf)
-            If Microsoft.VisualBasic.Left(Buf, 8) = "ENTITIES" Then
+            If Trim(Buf) = "ENTITIES" Then
                 Exit Do
             End If
         Loop
@@ -128,7 +128,7 @@ Module Extract
         Do Until Fileo.AtEndOfStream
             Buf = Fileo.readLine
             Lst_ENTITIE.Add(Buf)
-            If Microsoft.VisualBasic.Left(Buf, 7) = "OBJECTS" Then
+            If Trim(Buf) = "OBJECTS" Then
                 Exit Do
             End If
         Loop
@@ -137,7 +137,7 @@ Module Extract
         Do Until Fileo.AtEndOfStream
             Buf = Fileo.readLine
             Lst_OBJECT.Add(Buf)
-            If Microsoft.VisualBasic.Left(Buf, 3) = "EOF" Then
+            If Trim(Buf) = "EOF" Then
                 Exit Do
             End If
         Loop
@@ -330,9 +330,9 @@ Err6:
                     Col1 = Row + 2
                     AttOut = 0
                     Do Until Trim(Lst_ENTITIE(Col1)) = "0" And Trim(Lst_ENTITIE(Col1 + 1)) = "SEQEND"
-                        ' Reaching another INSERT before SEQEND means this block has no
-                        ' attributes. AttOut stops its row from being added.
-                        If Trim(Lst_ENTITIE(Col1)) = "0" And Trim(Lst_ENTITIE(Col1 + 1)) = "INSERT" Then
+                        ' Reaching any other entity than an ATTRIB before SEQEND means this
+                        ' block has no attributes. AttOut stops its row from being added.
+                        If Trim(Lst_ENTITIE(Col1)) = "0" And Trim(Lst_ENTITIE(Col1 + 1)) <> "ATTRIB" Then
                             AttOut = 1
                             Exit Do
                         End If
@@ -977,8 +977,10 @@ Err16_1:
         com_Acad()   ' Acadオブジェクト使用関数
         If Acad.procName = "" Then
             MessageBox.Show("AutoCADが起動していません", "警告", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            cancel1 = 1
         ElseIf Acad.dwgName = "" Then
             MessageBox.Show("図面が開かれていません。", "警告", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            cancel1 = 1
         Else
             '--------- マス目の精度を決定する I
             Dim Precision As Integer
@@ -1055,6 +1057,8 @@ Err17:
             Beep()
             Err17 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & Chr(13) &
                   "ご迷惑をおかけして申し訳ございません。エラー「17」", MsgBoxStyle.Question, "エラーが発生しました")
+            ' An UNDO group that was begun is ended and taken back, as at the end of a run.
+            If Undo_CK = 1 Then send_Com("undo" & Chr(13) & "E" & Chr(13) & Chr(13) & "1")
             cancel1 = 1
         End If
 
@@ -1687,8 +1691,8 @@ Err40:
             ' Index of the last target column. Four entries from column 2 give 5, so ColumnCount
             ' becomes at least 6.
             Row_Cnt = Lst_DataList.Count + Col2 - 1
+            Col1MAX = .ColumnCount
             If Row_Cnt >= .ColumnCount Then
-                Col1MAX = .ColumnCount
                 .ColumnCount = Row_Cnt + 1
             End If
             If Form_main.Opt_Ext_Text.Checked And Form_main.Chk_Form_cood.CheckState = CheckState.Checked Then

@@ -29,7 +29,9 @@ Partial Friend Class Form_main
 		Dim ratX As Single
 
 		'システムDPIの取得
-		ratX = Panel1.CreateGraphics.DpiX / 120
+		Using G As Graphics = Panel1.CreateGraphics
+			ratX = G.DpiX / 120
+		End Using
 
 		With DataGridView1
 			'行、列幅を可変不能とする
@@ -248,7 +250,7 @@ Partial Friend Class Form_main
 			' The grid is hidden while both dimensions change and is laid out once when shown
 			' again.
 			.Visible = False
-			If Me.Width >= 240 Then
+			If Me.Width >= 490 Then
 				.Width = Me.Width - 200
 			Else
 				.Width = 290

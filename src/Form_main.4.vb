@@ -114,9 +114,10 @@ Partial Class Form_main
             '行区切りで分けた文字列を行配列に格納
             Dim Cpy_GYO_Array() As String = Split(Copytext, vbCrLf)
 
-            ' A trailing CrLf, as copied grid text usually has, gives one extra empty element. For
-            ' "a<TAB>b<CR><LF>c<TAB>d<CR><LF>" there are 3 elements, so the grid grows to 3 rows
-            ' from X, and the third gets an empty string in column Y.
+            ' A trailing CrLf, as copied grid text usually has, gives one extra empty element, which
+            ' is dropped. For "a<TAB>b<CR><LF>c<TAB>d<CR><LF>" 2 elements stay, so the grid grows
+            ' to 2 rows from X and the row below the pasted block keeps its values.
+            If UBound(Cpy_GYO_Array) > 0 And Cpy_GYO_Array(UBound(Cpy_GYO_Array)) = "" Then ReDim Preserve Cpy_GYO_Array(UBound(Cpy_GYO_Array) - 1)
             Dim Cpy_GYO_MAX As Integer = Cpy_GYO_Array.Length   'クリップボード行数
 
             '当該行数に不足がある場合は、行数追加
@@ -196,6 +197,8 @@ Partial Class Form_main
 
 
             Dim aryY() As String = Split(Copytext, vbCrLf)
+            ' As in GridPast, the empty element after a trailing CrLf is dropped.
+            If UBound(aryY) > 0 And aryY(UBound(aryY)) = "" Then ReDim Preserve aryY(UBound(aryY) - 1)
             Dim rows As Integer = aryY.Length
             If rowCount < startRow + rows Then Grid.RowCount = startRow + rows
 
@@ -206,7 +209,8 @@ Partial Class Form_main
                 Dim ccol As Integer = aryX.Length
                 ' Unlike GridPast, this widens the grid instead of stopping. Setting ColumnCount
                 ' adds text box columns at the right.
-                If colCount < startCol + ccol Then Grid.ColumnCount = startCol + ccol
+                ' colCount follows the grid, so a narrower later line does not take columns away.
+                If colCount < startCol + ccol Then Grid.ColumnCount = startCol + ccol : colCount = .ColumnCount
                 'Grid(Ｘ座標,Y座標)
 
 
@@ -266,6 +270,8 @@ Partial Class Form_main
 
 
             Dim aryY() As String = Split(Copytext, vbCrLf)
+            ' As in GridPast, the empty element after a trailing CrLf is dropped.
+            If UBound(aryY) > 0 And aryY(UBound(aryY)) = "" Then ReDim Preserve aryY(UBound(aryY) - 1)
             Dim rows As Integer = aryY.Length
             ' Each CrLf line fills one grid row from startRow down.
             If rowCount < startRow + rows Then Grid.RowCount = startRow + rows
@@ -380,13 +386,17 @@ Partial Class Form_main
             With Grid
 
                 ' Unlike GridAllDelete, this keeps the rows and their styles and only overwrites
-                ' values. Unlike GridDelete, it also writes into check box cells.
+                ' values. Unlike GridDelete, it also clears check box cells, to False.
                 Dim RowsMax As Integer = .RowCount
                 Dim ColsMax As Integer = .ColumnCount
 
                 For I As Integer = 0 To RowsMax - 1
                     For J As Integer = 0 To ColsMax - 1
-                        Grid(J, I).Value = String.Empty
+                        If TypeOf Grid(J, I) Is DataGridViewCheckBoxCell Then
+                            Grid(J, I).Value = False
+                        Else
+                            Grid(J, I).Value = String.Empty
+                        End If
                     Next
                 Next
             End With
@@ -401,7 +411,7 @@ Partial Class Form_main
         '選択されている行の数
         Dim SelectedCount = Grid.SelectedRows.Count
 
-        ' The current cell fixes where rows go, and the count of selected rows fixes how many.
+        ' The selected rows fix where rows go and how many.
         If Index < 0 Then
             MsgBox("行が正しく選択されていません")
             Exit Sub
@@ -412,7 +422,9 @@ Partial Class Form_main
 
 
         '選択されている行の数だけ、上に行を挿入する
-        For i As Integer = Index - SelectedCount + 1 To Index
+        ' The rows go above the topmost selected row, wherever the current cell is in the selection.
+        Dim Top As Integer = Grid.SelectedRows.Cast(Of DataGridViewRow)().Min(Function(R) R.Index)
+        For i As Integer = Top To Top + SelectedCount - 1
 
             ' Each inserted row is based on row 0, whatever rows are selected.
             Grid.Rows.InsertCopy(0, i)

@@ -18,11 +18,13 @@ Module Zushin
         If acad.procName = "" Then
             MessageBox.Show("AutoCADが起動していません", "警告",
             MessageBoxButtons.OK, MessageBoxIcon.Error)
+            cancel1 = 1
             Exit Sub
         End If
         If acad.dwgName = "" Then
             MessageBox.Show("図面が開かれていません。", "警告",
             MessageBoxButtons.OK, MessageBoxIcon.Error)
+            cancel1 = 1
             Exit Sub
         End If
 
@@ -94,6 +96,8 @@ Exit Sub
 ERRend:
         Beep()
         ZErr1 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & vbCr & "ご迷惑をおかけして申し訳ございません。エラー「Z1」", MsgBoxStyle.Question, "エラーが発生しました")
+        ' An undo group that was begun is ended and taken back, as at the end of a run.
+        If NextRun = 1 Then Call send_Com("undo" & vbCr & "E" & vbCr & vbCr & "1")
         cancel1 = 1
 
     End Sub
@@ -103,11 +107,13 @@ ERRend:
         If acad.procName = "" Then
             MessageBox.Show("AutoCADが起動していません", "警告",
             MessageBoxButtons.OK, MessageBoxIcon.Error)
+            cancel1 = 1
             Exit Sub
         End If
         If acad.dwgName = "" Then
             MessageBox.Show("図面が開かれていません。", "警告",
             MessageBoxButtons.OK, MessageBoxIcon.Error)
+            cancel1 = 1
             Exit Sub
         End If
 
@@ -176,6 +182,8 @@ Exit Sub
 ERRend:
         Beep()
         ZErr2 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & vbCr & "ご迷惑をおかけして申し訳ございません。エラー「Z2」", MsgBoxStyle.Question, "エラーが発生しました")
+        ' An undo group that was begun is ended and taken back, as at the end of a run.
+        If NextRun = 1 Then Call send_Com("undo" & vbCr & "E" & vbCr & vbCr & "1")
         cancel1 = 1
 
     End Sub

@@ -12,6 +12,16 @@ Public Class ExtractionTests
                                                           FormSet.Chk_Text_All()
                                                       End Sub)
         Assert.Equal({"地番 1-2", "{面積}|φ100", "ブロック文字", "寸法 150", "A-01", "品名|数量", "杭|4", "引出線 A"}, Cad.Rows(Form))
+        ' A block reference without attributes, before an old-style polyline, gives no row.
+        Dim Data As String = IO.Path.Combine(IO.Path.GetDirectoryName(GetType(Cad).Assembly.Location), "data")
+        Dim Lines As List(Of String) = IO.File.ReadAllLines(IO.Path.Combine(Data, "drawing.dxf")).ToList()
+        Lines.InsertRange(Lines.IndexOf("POLYLINE") - 1, {"  0", "INSERT", "  2", "BLK", " 10", "0.0", " 20", "0.0", " 30", "0.0"})
+        IO.File.WriteAllText(IO.Path.Combine(Data, "plain_insert.dxf"), String.Join(vbCrLf, Lines) & vbCrLf)
+        Form = Cad.Extract("plain_insert", Sub(F)
+                                               F.Opt_Ext_Text.Checked = True
+                                               F.Chk_Form_atai.Checked = True
+                                           End Sub)
+        Assert.Equal("A-01", Form.DataGridView1(0, 0).Value)
     End Sub
 
     <Fact>

@@ -115,6 +115,23 @@ Public Class GridTests
     End Sub
 
     <Fact>
+    Public Sub Pasting_keeps_the_cells_it_does_not_paste_over()
+        ' Text that ends with a line break, as a spreadsheet copies it, leaves the row below alone.
+        For Each Paste As Action In New Action() {AddressOf FormSet.Paste_menu, AddressOf FormSet.Paste_menu2, AddressOf FormSet.Paste_menuXYZ}
+            Dim View As DataGridView = Grid(vbLf & vbLf & "keep", "0,0")
+            Ui.Run(Sub() Clipboard.SetText("1" & vbTab & "2" & vbCrLf & "3" & vbTab & "4" & vbCrLf))
+            Ui.Run(Paste)
+            Assert.Equal({"1", "2", "3", "4", "keep"}, {Cell(View, 0, 0), Cell(View, 1, 0), Cell(View, 0, 1), Cell(View, 1, 1), Cell(View, 0, 2)})
+        Next
+        ' A narrower line after a wider one keeps the columns that the wider one added.
+        Dim Wide As DataGridView = Grid("", "8,0")
+        Ui.Run(Sub() Clipboard.SetText("a" & vbTab & "b" & vbTab & "c" & vbTab & "d" & vbCrLf & "e" & vbTab & "f" & vbTab & "g"))
+        Ui.Run(AddressOf FormSet.Paste_menu2)
+        Assert.Equal(12, Wide.ColumnCount)
+        Assert.Equal({"d", "g"}, {Cell(Wide, 11, 0), Cell(Wide, 10, 1)})
+    End Sub
+
+    <Fact>
     Public Sub Clearing_the_selection_or_everything()
         Dim View As DataGridView = Grid("a" & vbTab & "b" & vbLf & "c", "1,0")
         Ui.Run(AddressOf FormSet.SetDele_menu)
@@ -147,6 +164,16 @@ Public Class GridTests
         Ui.Run(AddressOf FormSet.GyoDele_menu)
         Assert.Equal({"a", "c"}, {Cell(View, 0, 0), Cell(View, 0, 2)})
         Assert.Equal(50, View.RowCount)
+        ' Rows selected downward from the current row get as many new rows above them.
+        Ui.Run(Sub()
+                   View.CurrentCell = View(0, 0)
+                   View.ClearSelection()
+                   View.Rows(0).Selected = True
+                   View.Rows(1).Selected = True
+               End Sub)
+        Ui.Run(AddressOf FormSet.Gyoin_menu)
+        Assert.Equal({"a", "c"}, {Cell(View, 0, 2), Cell(View, 0, 4)})
+        Assert.Equal(52, View.RowCount)
     End Sub
 
 End Class
