@@ -15,13 +15,13 @@ Module Zushin
     Sub Regi_Inqiry()
 
         Call com_Acad()
-        If acad.procName = "" Then
+        If Acad.procName = "" Then
             MessageBox.Show("AutoCADが起動していません", "警告",
             MessageBoxButtons.OK, MessageBoxIcon.Error)
             cancel1 = 1
             Exit Sub
         End If
-        If acad.dwgName = "" Then
+        If Acad.dwgName = "" Then
             MessageBox.Show("図面が開かれていません。", "警告",
             MessageBoxButtons.OK, MessageBoxIcon.Error)
             cancel1 = 1
@@ -31,11 +31,11 @@ Module Zushin
         Dim Ext_Accuracy1 As Integer
         ' LUPREC accepts 0 to 8, so larger values are capped. Non-numeric text fails here, before
         ' the error handler is set.
-        Ext_Accuracy1 = form_main.Cbo_Ext_seido.Text
+        Ext_Accuracy1 = Form_main.Cbo_Ext_seido.Text
         If Ext_Accuracy1 > 8 Then Ext_Accuracy1 = 8
         ZErr1 = 0
         cancel1 = 0
-        form_main.Txt_clip.Text = ""
+        Form_main.Txt_clip.Text = ""
 
 
         On Error GoTo ERRend
@@ -46,7 +46,7 @@ Module Zushin
         Dim NextRun As Integer
         NextRun = 0
 
-        AppActivate(acad.proId)
+        AppActivate(Acad.proId)
 
         '        undoを追加
         If CommandWaited() = 1 Then
@@ -75,7 +75,7 @@ Module Zushin
         ' Escape dismisses MASSPROP's remaining prompt before the history is read.
         send_Esc()
         GetTextHist()
-        form_main.Txt_clip.Text = TextHist
+        Form_main.Txt_clip.Text = TextHist
 
         '        undoを追加
         SendText = "undo" & vbCr & "E" & vbCr & vbCr & "1"
@@ -104,13 +104,13 @@ ERRend:
     Sub PLINE_Inqiry()
 
         Call com_Acad()
-        If acad.procName = "" Then
+        If Acad.procName = "" Then
             MessageBox.Show("AutoCADが起動していません", "警告",
             MessageBoxButtons.OK, MessageBoxIcon.Error)
             cancel1 = 1
             Exit Sub
         End If
-        If acad.dwgName = "" Then
+        If Acad.dwgName = "" Then
             MessageBox.Show("図面が開かれていません。", "警告",
             MessageBoxButtons.OK, MessageBoxIcon.Error)
             cancel1 = 1
@@ -118,11 +118,11 @@ ERRend:
         End If
 
         Dim Ext_Accuracy1 As Integer
-        Ext_Accuracy1 = form_main.Cbo_Ext_seido.Text
+        Ext_Accuracy1 = Form_main.Cbo_Ext_seido.Text
         If Ext_Accuracy1 > 8 Then Ext_Accuracy1 = 8
         ZErr2 = 0
         cancel1 = 0
-        form_main.Txt_clip.Text = ""
+        Form_main.Txt_clip.Text = ""
 
 
         On Error GoTo ERRend
@@ -133,7 +133,7 @@ ERRend:
         Dim NextRun As Integer
         NextRun = 0
 
-        AppActivate(acad.proId)
+        AppActivate(Acad.proId)
 
         '        undoを追加
         If CommandWaited() = 1 Then
@@ -162,7 +162,7 @@ ERRend:
 
         send_Esc()
         GetTextHist()
-        form_main.Txt_clip.Text = TextHist
+        Form_main.Txt_clip.Text = TextHist
 
         '        undoを追加
         SendText = "undo" & vbCr & "E" & vbCr & vbCr & "1"
@@ -200,7 +200,7 @@ ERRend:
         Dim Strlen As Long
 
 
-        Strdwg = form_main.Txt_clip.Text
+        Strdwg = Form_main.Txt_clip.Text
         Strlen = Strdwg.Length
         ' Taking the last occurrence keeps only the latest run's output. The captured text is
         ' limited to 30000 bytes, so a long listing can push the LUPREC echo out of it; that case
@@ -221,7 +221,7 @@ ERRend:
         End If
         Strdwg = Mid(Strdwg, strPoint2 + 1)
 
-        form_main.Txt_clip.Text = Strdwg
+        Form_main.Txt_clip.Text = Strdwg
         Exit Sub
 
 
@@ -259,13 +259,13 @@ ERRend:
         On Error GoTo ERRend
 
 
-        If form_main.Chk_Ext_Zuketu.CheckState = 0 Then
+        If Form_main.Chk_Ext_Zuketu.CheckState = 0 Then
             StrSepchar = vbTab
         Else
             StrSepchar = ","
         End If
 
-        StrRegion = form_main.Txt_clip.Text
+        StrRegion = Form_main.Txt_clip.Text
 
         ' Half-width labels are rewritten to full-width so one set of split markers covers both
         ' text window forms.
@@ -319,7 +319,7 @@ ERRend:
                     myText1 = Trim(strX) & StrSepchar & strImn
                 End If
                 Lst_DataList.Add(myText1)
-                If form_main.Chk_Zu_Draw.Checked = True Then
+                If Form_main.Chk_Zu_Draw.Checked = True Then
                     Call M_point(strX, strY, strZ)
                 End If
             Next
@@ -328,11 +328,11 @@ ERRend:
         ' Rcancel stays 1 when no region marker was found. The message names the object type the
         ' user chose.
         If Rcancel = 1 Then
-            If form_main.Opt_Region.Checked = True Then
-                form_main.TopMost = True
+            If Form_main.Opt_Region.Checked = True Then
+                Form_main.TopMost = True
                 MsgBox("選択された図形は、「リージョン」ではありません。", MsgBoxStyle.Question, "図形要素の確認")
             Else
-                form_main.TopMost = True
+                Form_main.TopMost = True
                 MsgBox("選択された図形は、「閉じたポリライン」ではありません。", MsgBoxStyle.Question, "図形要素の確認")
             End If
 
@@ -354,21 +354,16 @@ ERRend:
     ''' </summary>
     Sub M_point(ByVal MpX As String, ByVal MpY As String, ByVal MpZ As String)
 
-        Dim strPoint1 As Single
+        Dim HalfSize As Single
         Dim Scale As Single
-        Dim Drwpoint1, Drwpoint2, Drwpoint3 As String
-
-        Drwpoint1 = MpX
-        Drwpoint2 = MpY
-        Drwpoint3 = MpZ
 
         Call com_Acad()
-        If acad.procName = "" Then
+        If Acad.procName = "" Then
             MessageBox.Show("AutoCADが起動していません", "警告",
             MessageBoxButtons.OK, MessageBoxIcon.Error)
             Exit Sub
         End If
-        If acad.dwgName = "" Then
+        If Acad.dwgName = "" Then
             MessageBox.Show("図面が開かれていません。", "警告",
             MessageBoxButtons.OK, MessageBoxIcon.Error)
             Exit Sub
@@ -379,18 +374,18 @@ ERRend:
         ' Draws nothing unless AutoCAD is waiting for a command.
         If CommandWaited() <> 1 Then Exit Sub
 
-        strPoint1 = Val(form_main.Cmb_MCD.Text) / 2
-        Scale = Val(form_main.Cmb_Scale.Text)
+        HalfSize = Val(Form_main.Cmb_MCD.Text) / 2
+        Scale = Val(Form_main.Cmb_Scale.Text)
 
-        If Drwpoint3 = "" Then
+        If MpZ = "" Then
             ' An empty Z means a 2D centroid, so the point is sent as x,y. The underscore prefix
             ' makes AutoCAD accept the English command name in any language version.
-            SendText = "_circle" & vbCr & Drwpoint1 & "," & Drwpoint2 & vbCr & strPoint1 * Scale
+            SendText = "_circle" & vbCr & MpX & "," & MpY & vbCr & HalfSize * Scale
             Call send_Com(SendText)
             Exit Sub
         End If
 
-        SendText = "_circle" & vbCr & Drwpoint1 & "," & Drwpoint2 & "," & Drwpoint3 & vbCr & strPoint1 * Scale
+        SendText = "_circle" & vbCr & MpX & "," & MpY & "," & MpZ & vbCr & HalfSize * Scale
         Call send_Com(SendText)
 
         Exit Sub
