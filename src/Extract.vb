@@ -426,7 +426,7 @@ Err8:
     Sub Ext_ENTI_MLeader()
         Err8_1 = 0
         On Error GoTo Err8_1
-        Dim Row, Col1, Col2, Col3 As Long
+        Dim Row, Col1, Col2 As Long
         Dim Val As String = ""
         For Row = 0 To Lst_ENTITIE.Count - 1
             If Row Mod 2 <> 1 Then
@@ -459,7 +459,7 @@ Err8_1:
 
     'LINE Enti ※XYZ(１行3列)
     Sub Ext_XYZ_Line()
-        Dim Row, Col1, Col2, Col3 As Long
+        Dim Row, Col1, Col2 As Long
         Dim Val1(2), Val2(2) As String
         Dim Valstr As String
         Dim Ketu_kk As String
@@ -509,7 +509,7 @@ Err9:
 
     'LWPOLYLINE Enti ※XYZ(水平とxyのみ)
     Sub Ext_XYZ_Poly()
-        Dim Row, Col1, Col2, Col3 As Long
+        Dim Row, Col1, Col2 As Long
         Dim Val1(1) As String
         Dim Val2, ValSum, Valstr As String
         Dim Ketu_kk As String
@@ -610,7 +610,7 @@ Err11:
 
     'POINT Enti ※XYZ(1行3列)
     Sub Ext_XYZ_POINT()
-        Dim Row, Col1, Col2, Col3 As Long
+        Dim Row, Col1, Col2 As Long
         Dim ValPnt(2) As String
         Dim Valstr As String
         Dim Ketu_kk As String
@@ -652,7 +652,7 @@ Err11:
 
     'TEXT Enti　※XYZ(1行3列)
     Sub Ext_XYZ_TEXT()
-        Dim Row, Col1, Col2, Col3 As Long
+        Dim Row, Col1, Col2 As Long
         Dim Val(2) As String
         Dim Valstr As String
         Dim Ketu_kk As String
@@ -691,7 +691,7 @@ Err12:
 
     'MTEXT Enti　※XYZ(1行3列)
     Sub Ext_XYZ_MTEXT()
-        Dim Row, Col1, Col2, Col3 As Long
+        Dim Row, Col1, Col2 As Long
         Dim Val(2) As String
         Dim Valstr As String
         Dim Ketu_kk As String
@@ -730,7 +730,7 @@ Err13:
 
     'TEXT,MTEXT Enti　※XYZ(1行3列)　最初の座標点で止まる
     Sub Ext_XYZ_MIXTEXT()
-        Dim Row, Col1, Col2, Col3 As Long
+        Dim Row, Col1, Col2 As Long
         Dim Val(2) As String
         Dim Valstr As String
         Dim Ketu_kk As String
@@ -769,7 +769,7 @@ Err12:
 
     'INSERT Enti　※XYZ(1行3列)
     Sub Ext_XYZ_INSERT()
-        Dim Row, Col1, Col2, Col3 As Long
+        Dim Row, Col1, Col2 As Long
         Dim Val(2) As String
         Dim Valstr As String
         Dim Ketu_kk As String
@@ -808,7 +808,7 @@ Err14:
 
     'CIRCLE Enti　※XYZ(1行3列)
     Sub Ext_XYZ_CIRCLE()
-        Dim Row, Col1, Col2, Col3 As Long
+        Dim Row, Col1, Col2 As Long
         Dim Val(2) As String
         Dim Valstr As String
         Dim Ketu_kk As String
@@ -847,7 +847,7 @@ Err15:
 
     'DIMENSION Enti(寸法=DISP値+1) ※DISPに設定した値や数値(aaa 13.73)の表示をする。
     Sub Ext_DIM_Text()
-        Dim Row, Col1, Col2, Col3 As Long
+        Dim Row, Col1, Col2 As Long
         Dim Buf(1) As String
         Dim Valstr As String
         Err16 = 0
@@ -970,9 +970,6 @@ Err16_1:
     Sub Ext_List_cmd()
         ' Sends LIST for the previous selection set to AutoCAD and copies the resulting command
         ' history into Txt_clip. cancel1 is set to 1 on every path that stops early.
-        Dim I As Integer
-        Dim Wscr As Object
-        Dim cntProcID As Integer
         Dim Undo_Text As String
         com_Acad()   ' Acadオブジェクト使用関数
         If Acad.procName = "" Then
@@ -1071,13 +1068,11 @@ Err17:
         ' so older history is not parsed.
         Dim List_Txt, Text_buf As String
         Dim List As Long
-        Dim list_leng As Long
 
 
         Err18 = 0
         On Error GoTo Err18
         List_Txt = Form_main.Txt_clip.Text
-        list_leng = CLng(List_Txt.Length)
         ' キー情報QAFLAGSで6が選択されると、「LUPREC」の後に「LIST」が現れる
         '  選択されるものが多くなると、途中に表示される可能性あり
         List = List_Txt.LastIndexOf("LUPREC")
@@ -1120,8 +1115,6 @@ Err18:
     Sub Ext_measu_Line()
         Dim Cols As Long
         Dim List_Txt As String
-        Dim TextBuf, Nam_Buf, Num_Buf, List_Back As String
-        Dim List_min As Integer
 
         Err19 = 0
         On Error GoTo Err19
@@ -1196,7 +1189,6 @@ Err22:
     Sub Ext_measu_arc()
         Dim Cols As Long
         Dim List_Txt As String
-        Dim Text_Buf, Nam_Buf As String
         Dim List_base As Long
 
         Err23 = 0
@@ -1272,12 +1264,11 @@ Err39:
 
 
     Sub Ext_UCS_Line()
-        Dim Cblank, xyz_ketu As String
+        Dim Cblank As String
         If Form_main.Chk_Ext_ketu.CheckState = 0 Then Cblank = Chr(9) Else Cblank = ","
-        Dim Cols, Rows As Long
+        Dim Cols As Long
         Dim List_Txt As String
-        Dim TextBuf, ColSum, Nam_Buf, Num_Buf As String
-        Dim List_min As Integer
+        Dim Nam_Buf, Num_Buf As String
         Dim List_base As Long
 
         Err26 = 0
@@ -1322,15 +1313,14 @@ Err26:
 
     'LWPOLYLINE 軸方向に水平及び文字列の番地がONの場合(Z方向は表示されない)
     Sub Ext_UCS_Poly()
-        Dim Cblank, xyz_ketu As String
+        Dim Cblank As String
         If Form_main.Chk_Ext_ketu.CheckState = 0 Then Cblank = Chr(9) Else Cblank = ","
         Dim Cols, Rows As Long
 
         Err27 = 0
         On Error GoTo Err27
-        Dim List_Txt, TextBuf, Nam_Buf, ColSum As String
+        Dim List_Txt, Nam_Buf, ColSum As String
         Dim HeiPkt_Arr(), List_Arr() As String
-        Dim List_val1, List_val2 As String
         Dim List_base As Long
 
         List_Txt = Form_main.Txt_clip.Text
@@ -1372,15 +1362,14 @@ Err27:
 
     'POLYLINE　軸方向に水平及び文字列の番地がONの場合(Z方向は表示されない)
     Sub Ext_UCS_3DPoly()
-        Dim Cblank, xyz_ketu As String
+        Dim Cblank As String
         If Form_main.Chk_Ext_ketu.CheckState = 0 Then Cblank = Chr(9) Else Cblank = ","
         Dim Cols, Rows As Long
 
         Err28 = 0
         On Error GoTo Err28
-        Dim List_Txt, TextBuf, Nam_Buf, ColSum As String
+        Dim List_Txt, Nam_Buf, ColSum As String
         Dim HeiPkt_Arr(), List_Arr() As String
-        Dim List_val1, List_val2 As String
         Dim List_base As Long
 
         List_Txt = Form_main.Txt_clip.Text
@@ -1435,18 +1424,16 @@ Err29:
 
     ' TEXTの座標
     Sub Ext_UCS_TEXT()
-        Dim Cblank, xyz_ketu As String
+        Dim Cblank As String
         If Form_main.Chk_Ext_ketu.CheckState = 0 Then Cblank = Chr(9) Else Cblank = ","
-        Dim Cols, Rows As Long
-        Dim TextBuf, ColSum, Nam_Buf, Num_Buf As String
-        Dim List_min As Integer
+        Dim Cols As Long
+        Dim Nam_Buf As String
         Dim List_base As Long
 
         Err30 = 0
         On Error GoTo Err30
         Dim List_Arr() As String
-        Dim TextArr(), HeiPkt_Arr(), List_Txt As String
-        Dim List_val As String
+        Dim TextArr(), List_Txt As String
 
         List_Txt = Form_main.Txt_clip.Text
 
@@ -1573,7 +1560,6 @@ Err36:
     Sub Ext_AREA_circle()
         Dim Cols As Long
         Dim List_Txt As String
-        Dim Text_Buf, Nam_Buf As String
         Dim List_base As Long
 
         Err37 = 0
@@ -1909,8 +1895,8 @@ Err42:
     ''' </summary>
     Private Sub SpLengText(TargetName As String, SplitName1 As String, SplitName2 As String, Rep As Integer, FndName As String, RepName As String)
         Dim Cols As Long
-        Dim TextBuf, Txt_Buf As String
-        Dim Text_Buf, Nam_Buf, List_Txt() As String
+        Dim Txt_Buf As String
+        Dim List_Txt() As String
 
         ' 確認を取る
         Txt_Buf = Form_main.Txt_clip.Text
@@ -1941,12 +1927,11 @@ Err42:
     ''' Otherwise the index raises and the caller's handler shows its message.
     ''' </summary>
     Private Sub SpUCS_XYZ(TargetName As String, SplitName1 As String, SplitName2 As String)
-        Dim Cblank, xyz_ketu As String
+        Dim Cblank As String
         If Form_main.Chk_Ext_ketu.CheckState = 0 Then Cblank = Chr(9) Else Cblank = ","
         Dim Cols As Long
-        Dim w, x, y, z, TextBuf, Nam_Buf, Num_Buf As String
         Dim ArrBuf(), BufList() As String
-        Dim List_val1, List_val2, List_Txt As String
+        Dim List_Txt As String
         Dim List_base As Long
 
         List_Txt = Form_main.Txt_clip.Text
@@ -1966,8 +1951,7 @@ Err42:
             ' Val keeps the leading number of a non-numeric value. Values with a comma are left as
             ' text, because Val("1,234.5") would give 1.
             If InStr(XYZBuf, ",") = 0 And Not IsNumeric(XYZBuf) Then XYZBuf = Val(XYZBuf)
-            x = Trim(BufList(1)) & Cblank & Trim(BufList(2)) & Cblank & XYZBuf
-            Lst_DataList.Add(x)
+            Lst_DataList.Add(Trim(BufList(1)) & Cblank & Trim(BufList(2)) & Cblank & XYZBuf)
         Next Cols
     End Sub
 

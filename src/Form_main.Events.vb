@@ -460,10 +460,8 @@ Partial Friend Class Form_main
 	End Sub
 
 	Public Sub mnu_set_copy_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnu_set_copy.Click
-		' Declared as Object, so Checked is late-bound. The menu check and Chk_copy_ON are flipped
-		' together to stay in step.
-		Dim m As Object = mnu_set_copy
-		With m
+		' The menu check and Chk_copy_ON are flipped together to stay in step.
+		With mnu_set_copy
 			If .Checked Then
 				.Checked = False
 				Chk_copy_ON.CheckState = CheckState.Unchecked
@@ -475,8 +473,7 @@ Partial Friend Class Form_main
 	End Sub
 
 	Public Sub mnu_set_mixtext_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnu_set_mixtext.Click
-		Dim m As Object = mnu_set_mixtext
-		With m
+		With mnu_set_mixtext
 			If .Checked Then
 				.Checked = False
 				Chk_mixtext.CheckState = CheckState.Unchecked

@@ -197,11 +197,9 @@ ERRend:
 
         Dim Strdwg As String
         Dim strPoint1, strPoint2 As Long
-        Dim Strlen As Long
 
 
         Strdwg = Form_main.Txt_clip.Text
-        Strlen = Strdwg.Length
         ' Taking the last occurrence keeps only the latest run's output. The captured text is
         ' limited to 30000 bytes, so a long listing can push the LUPREC echo out of it; that case
         ' is reported as too many objects.
