@@ -57,8 +57,8 @@ Module GetAuto
     Private Const WM_GETTEXT As Integer = &HD
     Private colWindows As New Collection
     Private mainClass As String
-    Private strcunt As Integer
-    Private Marcunt As Integer
+    Private childNo As Integer
+    Private marinNo As Integer
 
     ''' <summary>
     ''' Counters and the collection are reset on every call so an earlier scan cannot leak in.
@@ -69,8 +69,8 @@ Module GetAuto
         claNo = 0
         drwNo = 0
         txtwNo = 0
-        strcunt = 0
-        Marcunt = 0
+        childNo = 0
+        marinNo = 0
 
         colWindows = New Collection
 
@@ -99,31 +99,25 @@ Module GetAuto
         Dim txt1 As Byte() = New Byte(30000) {}
         GetClassName(hWnd, buffer1, 255)
 
-        Dim str1 As String
-        str1 = StripNulls(buffer1)
+        Dim strClass As String
+        strClass = StripNulls(buffer1)
 
         SendMessage(hWnd, WM_GETTEXT, 30000, txt1)
         Dim strTxt1 As String
         strTxt1 = StripNulls(txt1)
 
         If acad_Tool.Acad.mainTitle = strTxt1 Then
-            GetmainClass = str1
+            GetmainClass = strClass
         End If
 
         ' Prefix match on the caption. Returning 0 stops EnumWindows, so only the first matching
         ' text window is kept; returning 1 continues.
         If Left(strTxt1, TextWindLen) = TextWindname Then
 
-
-            If acad_Tool.Acad.dwgName = "" Then
-                Dim strsp() As String
-                strsp = strTxt1.Split("-")
-
-            End If
-            GetTextClass = str1
+            GetTextClass = strClass
             txtwNo += 1
             claNo += 1
-            colWindows.Add(New Collection From {New Object() {hWnd, str1, strTxt1}})
+            colWindows.Add(New Collection From {New Object() {hWnd, strClass, strTxt1}})
             Return 0
         Else
             Return 1
@@ -140,23 +134,23 @@ Module GetAuto
         Dim buftxt As Byte() = New Byte(30000) {}
 
         GetClassName(hWnd, buf, 255)
-        Dim str1 As String
-        str1 = StripNulls(buf)
+        Dim strClass As String
+        strClass = StripNulls(buf)
 
         SendMessage(hWnd, WM_GETTEXT, 30000, buftxt)
         Dim strTxt1 As String
         strTxt1 = StripNulls(buftxt)
 
-        ' strcunt numbers children in enumeration order. Marcunt remembers the child whose class
+        ' childNo numbers children in enumeration order. marinNo remembers the child whose class
         ' matches the text window and whose text is "Marin". The wanted text is read at a fixed
         ' offset after it: one for the command line, two for the history. This only works while
         ' the child order stays fixed.
-        strcunt += 1
+        childNo += 1
         Select Case mainClass
 
             Case "Afx:00400000:8:00010011"
-                If str1 = GetTextClass And strTxt1 = "Marin" Then Marcunt = strcunt
-                If (Marcunt > 0) And (strcunt = (Marcunt + 1)) Then
+                If strClass = GetTextClass And strTxt1 = "Marin" Then marinNo = childNo
+                If (marinNo > 0) And (childNo = (marinNo + 1)) Then
                     CommandText = strTxt1
                     CmdHist = strTxt1
 
@@ -164,8 +158,8 @@ Module GetAuto
 
             Case "Afx:00400000:b:00010011"
 
-                If str1 = GetTextClass And strTxt1 = "Marin" Then Marcunt = strcunt
-                If (Marcunt > 0) And (strcunt = (Marcunt + 2)) Then
+                If strClass = GetTextClass And strTxt1 = "Marin" Then marinNo = childNo
+                If (marinNo > 0) And (childNo = (marinNo + 2)) Then
                     TextHist = strTxt1
                 End If
 
