@@ -98,34 +98,34 @@ Partial Friend Class Form_main
 		With Cmb_Scale
 			' Clearing first keeps the list from doubling if this code runs again.
 			.Items.Clear()
-			.Items.Add(CStr(1))
-			.Items.Add(CStr(2))
-			.Items.Add(CStr(3))
-			.Items.Add(CStr(4))
-			.Items.Add(CStr(5))
-			.Items.Add(CStr(10))
-			.Items.Add(CStr(20))
-			.Items.Add(CStr(30))
-			.Items.Add(CStr(40))
-			.Items.Add(CStr(50))
-			.Items.Add(CStr(60))
-			.Items.Add(CStr(70))
-			.Items.Add(CStr(80))
-			.Items.Add(CStr(90))
-			.Items.Add(CStr(100))
-			.Items.Add(CStr(200))
-			.Items.Add(CStr(300))
-			.Items.Add(CStr(400))
-			.Items.Add(CStr(500))
-			.Items.Add(CStr(600))
-			.Items.Add(CStr(700))
-			.Items.Add(CStr(800))
-			.Items.Add(CStr(900))
-			.Items.Add(CStr(1000))
-			.Items.Add(CStr(2000))
-			.Items.Add(CStr(3000))
-			.Items.Add(CStr(4000))
-			.Items.Add(CStr(5000))
+			.Items.Add("1")
+			.Items.Add("2")
+			.Items.Add("3")
+			.Items.Add("4")
+			.Items.Add("5")
+			.Items.Add("10")
+			.Items.Add("20")
+			.Items.Add("30")
+			.Items.Add("40")
+			.Items.Add("50")
+			.Items.Add("60")
+			.Items.Add("70")
+			.Items.Add("80")
+			.Items.Add("90")
+			.Items.Add("100")
+			.Items.Add("200")
+			.Items.Add("300")
+			.Items.Add("400")
+			.Items.Add("500")
+			.Items.Add("600")
+			.Items.Add("700")
+			.Items.Add("800")
+			.Items.Add("900")
+			.Items.Add("1000")
+			.Items.Add("2000")
+			.Items.Add("3000")
+			.Items.Add("4000")
+			.Items.Add("5000")
 			.Text = 1
 		End With
 
@@ -514,7 +514,7 @@ Partial Friend Class Form_main
 	Private Sub ContextMenuStrip2_Opening(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles ContextMenuStrip2.Opening
 		' FramName keeps the last frame the menu opened on. It is left unchanged when there is no
 		' source control.
-		Dim ctlSource As Control = CType(CType(sender, ContextMenuStrip).SourceControl, Control)
+		Dim ctlSource As Control = CType(sender, ContextMenuStrip).SourceControl
 		If Not ctlSource Is Nothing Then
 			FormSet.FramName = ctlSource.Name
 		End If
