@@ -148,7 +148,7 @@ Module Extract
 
 Err2:
         Beep()
-        Err2 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & Chr(13) &
+        Err2 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & vbCr &
                   "ご迷惑をおかけして申し訳ございません。エラー「2」", MsgBoxStyle.Question, "エラーが発生しました")
         Exit Sub
     End Sub
@@ -184,7 +184,7 @@ Err2:
         Exit Sub
 Err3:
         Beep()
-        Err3 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & Chr(13) &
+        Err3 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & vbCr &
                   "ご迷惑をおかけして申し訳ございません。エラー「3」", MsgBoxStyle.Question, "エラーが発生しました")
         Exit Sub
     End Sub
@@ -216,7 +216,7 @@ Err3:
         Exit Sub
 Err4:
         Beep()
-        Err4 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & Chr(13) &
+        Err4 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & vbCr &
                   "ご迷惑をおかけして申し訳ございません。エラー「4」", MsgBoxStyle.Question, "エラーが発生しました")
         Exit Sub
     End Sub
@@ -248,7 +248,7 @@ Err4:
         Exit Sub
 Err3:
         Beep()
-        Err3 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & Chr(13) &
+        Err3 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & vbCr &
                   "ご迷惑をおかけして申し訳ございません。エラー「3」", MsgBoxStyle.Question, "エラーが発生しました")
         Exit Sub
     End Sub
@@ -278,7 +278,7 @@ Err3:
         Exit Sub
 Err5:
         Beep()
-        Err5 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & Chr(13) &
+        Err5 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & vbCr &
                   "ご迷惑をおかけして申し訳ございません。エラー「5」", MsgBoxStyle.Question, "エラーが発生しました")
         Exit Sub
     End Sub
@@ -308,7 +308,7 @@ Err5:
         Exit Sub
 Err6:
         Beep()
-        Err6 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & Chr(13) &
+        Err6 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & vbCr &
                   "ご迷惑をおかけして申し訳ございません。エラー「6」", MsgBoxStyle.Question, "エラーが発生しました")
         Exit Sub
     End Sub
@@ -342,7 +342,7 @@ Err6:
                                 If Trim(Lst_ENTITIE(Col3 + Col2 * 2)) = "1" Then '文字列番地が見つかったら
                                     ' If an ATTRIB has several code-1 pairs, the last one within
                                     ' the 19 pairs checked is used.
-                                    Val = Trim(Lst_ENTITIE(Col3 + Col2 * 2 + 1)) & Chr(9)
+                                    Val = Trim(Lst_ENTITIE(Col3 + Col2 * 2 + 1)) & vbTab
                                 End If
                             Next Col2
                             HText = HText & Val
@@ -361,7 +361,7 @@ Err6:
         Exit Sub
 Err7:
         Beep()
-        Err7 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & Chr(13) &
+        Err7 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & vbCr &
                   "ご迷惑をおかけして申し訳ございません。エラー「7」", MsgBoxStyle.Question, "エラーが発生しました")
         Exit Sub
     End Sub
@@ -398,7 +398,7 @@ Err7:
                     For Col1 = 1 To ROWCount Step 1
                         If Trim(Lst_ENTITIE(ColNo + Col1 * 2)) = "1" Then
                             ColCount = ColCount + 1
-                            Valstr = Trim(Lst_ENTITIE(ColNo + Col1 * 2 + 1)) & Chr(9)
+                            Valstr = Trim(Lst_ENTITIE(ColNo + Col1 * 2 + 1)) & vbTab
                             ValSum = ValSum & Valstr
                             ' A row is emitted every Col3 cells. With 3 columns and 7 cells, two
                             ' rows go out and the seventh cell is not added. A column count of 0
@@ -417,7 +417,7 @@ Err7:
         Exit Sub
 Err8:
         Beep()
-        Err8 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & Chr(13) &
+        Err8 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & vbCr &
                   "ご迷惑をおかけして申し訳ございません。エラー「8」", MsgBoxStyle.Question, "エラーが発生しました")
         Exit Sub
     End Sub
@@ -452,7 +452,7 @@ Err8:
         Exit Sub
 Err8_1:
         Beep()
-        Err8_1 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & Chr(13) &
+        Err8_1 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & vbCr &
                   "ご迷惑をおかけして申し訳ございません。エラー「8.1」", MsgBoxStyle.Question, "エラーが発生しました")
         Exit Sub
     End Sub
@@ -465,7 +465,7 @@ Err8_1:
         Dim Ketu_kk As String
         ' Unchecked uses a tab, so each coordinate gets its own cell. Checked uses a comma, so
         ' each point stays in one cell as "x,y,z".
-        If Form_main.Chk_Ext_ketu.CheckState = 0 Then Ketu_kk = Chr(9) Else Ketu_kk = ","
+        If Form_main.Chk_Ext_ketu.CheckState = CheckState.Unchecked Then Ketu_kk = vbTab Else Ketu_kk = ","
         Err9 = 0
         On Error GoTo Err9
         For Row = 0 To Lst_ENTITIE.Count - 1
@@ -494,14 +494,14 @@ Err8_1:
                     Next Col1
                     ' Start point and end point are always split by a tab. In comma mode this
                     ' gives 2 cells, in tab mode 6.
-                    Lst_DataList.Add(Join(Val1, Ketu_kk) & Chr(9) & Join(Val2, Ketu_kk))
+                    Lst_DataList.Add(Join(Val1, Ketu_kk) & vbTab & Join(Val2, Ketu_kk))
                 End If
             End If
         Next
         Exit Sub
 Err9:
         Beep()
-        Err9 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & Chr(13) &
+        Err9 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & vbCr &
                   "ご迷惑をおかけして申し訳ございません。エラー「9」", MsgBoxStyle.Question, "エラーが発生しました")
         Exit Sub
 
@@ -513,7 +513,7 @@ Err9:
         Dim Val1(1) As String
         Dim Val2, ValSum, Valstr As String
         Dim Ketu_kk As String
-        If Form_main.Chk_Ext_ketu.CheckState = 0 Then Ketu_kk = Chr(9) Else Ketu_kk = ","
+        If Form_main.Chk_Ext_ketu.CheckState = CheckState.Unchecked Then Ketu_kk = vbTab Else Ketu_kk = ","
         Err10 = 0
         On Error GoTo Err10
         ' Cleared here only, so it holds the rows of the latest LWPOLYLINE run.
@@ -532,12 +532,12 @@ Err9:
                                 Val1(1) = Trim(Lst_ENTITIE(Col2 + Col1 * 2 + 1))
                                 ' Each group 20 closes a vertex as "x<sep>y<TAB>". Elevation and Z
                                 ' are not included.
-                                Val2 = Join(Val1, Ketu_kk) & Chr(9)
+                                Val2 = Join(Val1, Ketu_kk) & vbTab
                                 ValSum = ValSum & Val2
                             ' The next code 0 ends the polyline and its row is added.
                             Case "0"
                                 Lst_DataList.Add(ValSum)
-                                Ext_Σ = Ext_Σ & Chr(13) & ValSum
+                                Ext_Σ = Ext_Σ & vbCr & ValSum
                                 Exit For
                         End Select
                     Next Col1
@@ -547,7 +547,7 @@ Err9:
         Exit Sub
 Err10:
         Beep()
-        Err10 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & Chr(13) &
+        Err10 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & vbCr &
                   "ご迷惑をおかけして申し訳ございません。エラー「10」", MsgBoxStyle.Question, "エラーが発生しました")
         Exit Sub
     End Sub
@@ -559,7 +559,7 @@ Err10:
         Dim Val(2) As String
         Dim Val2, ValSum, Valstr As String
         Dim Ketu_kk As String
-        If Form_main.Chk_Ext_ketu.CheckState = 0 Then Ketu_kk = Chr(9) Else Ketu_kk = ","
+        If Form_main.Chk_Ext_ketu.CheckState = CheckState.Unchecked Then Ketu_kk = vbTab Else Ketu_kk = ","
 
         ' POLYLINE Enti　※XYZ(１行3列)表示
         'ENTITIEリスト内のPOLYLINEの座標点を取り出し、3座標から3D Polylineの持つVERTEXの座標点を探し出して、リストアップする。
@@ -584,7 +584,7 @@ Err10:
                                         Val(1) = Trim(Lst_ENTITIE(Col3 + Col4 * 2 + 1))
                                     Case "30"
                                         Val(2) = Trim(Lst_ENTITIE(Col3 + Col4 * 2 + 1))
-                                        Val2 = Join(Val, Ketu_kk) & Chr(9)
+                                        Val2 = Join(Val, Ketu_kk) & vbTab
                                         ValSum = ValSum & Val2
                                     Case "0"
                                         Exit For
@@ -602,7 +602,7 @@ Err10:
         Exit Sub
 Err11:
         Beep()
-        Err11 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & Chr(13) &
+        Err11 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & vbCr &
                   "ご迷惑をおかけして申し訳ございません。エラー「11」", MsgBoxStyle.Question, "エラーが発生しました")
         Exit Sub
 
@@ -614,7 +614,7 @@ Err11:
         Dim ValPnt(2) As String
         Dim Valstr As String
         Dim Ketu_kk As String
-        If Form_main.Chk_Ext_ketu.CheckState = 0 Then Ketu_kk = Chr(9) Else Ketu_kk = ","
+        If Form_main.Chk_Ext_ketu.CheckState = CheckState.Unchecked Then Ketu_kk = vbTab Else Ketu_kk = ","
 
         Err11 = 0
         On Error GoTo Err11
@@ -644,7 +644,7 @@ Err11:
         Exit Sub
 Err11:
         Beep()
-        Err11 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & Chr(13) &
+        Err11 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & vbCr &
                   "ご迷惑をおかけして申し訳ございません。エラー「11」", MsgBoxStyle.Question, "エラーが発生しました")
         Exit Sub
     End Sub
@@ -656,7 +656,7 @@ Err11:
         Dim Val(2) As String
         Dim Valstr As String
         Dim Ketu_kk As String
-        If Form_main.Chk_Ext_ketu.CheckState = 0 Then Ketu_kk = Chr(9) Else Ketu_kk = ","
+        If Form_main.Chk_Ext_ketu.CheckState = CheckState.Unchecked Then Ketu_kk = vbTab Else Ketu_kk = ","
 
         Err12 = 0
         On Error GoTo Err12
@@ -684,7 +684,7 @@ Err11:
         Exit Sub
 Err12:
         Beep()
-        Err12 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & Chr(13) &
+        Err12 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & vbCr &
                   "ご迷惑をおかけして申し訳ございません。エラー「12」", MsgBoxStyle.Question, "エラーが発生しました")
         Exit Sub
     End Sub
@@ -695,7 +695,7 @@ Err12:
         Dim Val(2) As String
         Dim Valstr As String
         Dim Ketu_kk As String
-        If Form_main.Chk_Ext_ketu.CheckState = 0 Then Ketu_kk = Chr(9) Else Ketu_kk = ","
+        If Form_main.Chk_Ext_ketu.CheckState = CheckState.Unchecked Then Ketu_kk = vbTab Else Ketu_kk = ","
 
         Err13 = 0
         On Error GoTo Err13
@@ -723,7 +723,7 @@ Err12:
         Exit Sub
 Err13:
         Beep()
-        Err13 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & Chr(13) &
+        Err13 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & vbCr &
                   "ご迷惑をおかけして申し訳ございません。エラー「13」", MsgBoxStyle.Question, "エラーが発生しました")
         Exit Sub
     End Sub
@@ -734,7 +734,7 @@ Err13:
         Dim Val(2) As String
         Dim Valstr As String
         Dim Ketu_kk As String
-        If Form_main.Chk_Ext_ketu.CheckState = 0 Then Ketu_kk = Chr(9) Else Ketu_kk = ","
+        If Form_main.Chk_Ext_ketu.CheckState = CheckState.Unchecked Then Ketu_kk = vbTab Else Ketu_kk = ","
 
         Err12 = 0
         On Error GoTo Err12
@@ -762,7 +762,7 @@ Err13:
         Exit Sub
 Err12:
         Beep()
-        Err12 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & Chr(13) &
+        Err12 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & vbCr &
                   "ご迷惑をおかけして申し訳ございません。エラー「12」", MsgBoxStyle.Question, "エラーが発生しました")
         Exit Sub
     End Sub
@@ -773,7 +773,7 @@ Err12:
         Dim Val(2) As String
         Dim Valstr As String
         Dim Ketu_kk As String
-        If Form_main.Chk_Ext_ketu.CheckState = 0 Then Ketu_kk = Chr(9) Else Ketu_kk = ","
+        If Form_main.Chk_Ext_ketu.CheckState = CheckState.Unchecked Then Ketu_kk = vbTab Else Ketu_kk = ","
 
         Err14 = 0
         On Error GoTo Err14
@@ -801,7 +801,7 @@ Err12:
         Exit Sub
 Err14:
         Beep()
-        Err14 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & Chr(13) &
+        Err14 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & vbCr &
                   "ご迷惑をおかけして申し訳ございません。エラー「14」", MsgBoxStyle.Question, "エラーが発生しました")
         Exit Sub
     End Sub
@@ -812,7 +812,7 @@ Err14:
         Dim Val(2) As String
         Dim Valstr As String
         Dim Ketu_kk As String
-        If Form_main.Chk_Ext_ketu.CheckState = 0 Then Ketu_kk = Chr(9) Else Ketu_kk = ","
+        If Form_main.Chk_Ext_ketu.CheckState = CheckState.Unchecked Then Ketu_kk = vbTab Else Ketu_kk = ","
 
         Err15 = 0
         On Error GoTo Err15
@@ -840,7 +840,7 @@ Err14:
         Exit Sub
 Err15:
         Beep()
-        Err15 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & Chr(13) &
+        Err15 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & vbCr &
                   "ご迷惑をおかけして申し訳ございません。エラー「15」", MsgBoxStyle.Question, "エラーが発生しました")
         Exit Sub
     End Sub
@@ -871,14 +871,14 @@ Err15:
                                 Exit For
                         End Select
                     Next Col1
-                    Lst_DataList.Add(Join(Buf, Chr(9)))
+                    Lst_DataList.Add(Join(Buf, vbTab))
                 End If
             End If
         Next
         Exit Sub
 Err16:
         Beep()
-        Err16 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & Chr(13) &
+        Err16 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & vbCr &
                   "ご迷惑をおかけして申し訳ございません。エラー「16」", MsgBoxStyle.Question, "エラーが発生しました")
         Exit Sub
     End Sub
@@ -961,7 +961,7 @@ Lab1:
         Exit Sub
 Err16_1:
         Beep()
-        Err16 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & Chr(13) &
+        Err16 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & vbCr &
                   "ご迷惑をおかけして申し訳ございません。エラー「16-1」", MsgBoxStyle.Question, "エラーが発生しました")
         Exit Sub
     End Sub
@@ -1000,7 +1000,7 @@ Err16_1:
             ' together at the end.
             If CommandWaited() = 1 Then
                 ' クマンドが起動している場合　UNDOの開始を行う
-                Undo_Text = "UNDO" & Chr(13) & "BE"
+                Undo_Text = "UNDO" & vbCr & "BE"
                 send_Com(Undo_Text)
                 Undo_CK = 1
             Else
@@ -1014,12 +1014,12 @@ Err16_1:
             If GetSelect = 1 Then
                 ' QAFLAGS is set to 6 only around LIST and is put back to 0 straight after.
                 ' Ext_LIST_Get relies on LIST appearing after LUPREC in the history.
-                SendText = "QAFLAGS" & Chr(13) & "6"
+                SendText = "QAFLAGS" & vbCr & "6"
                 send_Com(SendText)
                 'LUPREC
-                SendText = "LUPREC" & Chr(13) & Precision & Chr(13) & "LIST" & Chr(13) & "P" & Chr(13)
+                SendText = "LUPREC" & vbCr & Precision & vbCr & "LIST" & vbCr & "P" & vbCr
                 send_Com(SendText)
-                SendText = "QAFLAGS" & Chr(13) & "0"
+                SendText = "QAFLAGS" & vbCr & "0"
                 send_Com(SendText)
                 SendText = "GRAPHSCR"
                 send_Com(SendText)
@@ -1035,7 +1035,7 @@ Err16_1:
             ' 結果を出力
             Form_main.Txt_clip.Text = TextHist
             '此れがエラー制御コマンド
-            SendText = "undo" & Chr(13) & "E" & Chr(13) & Chr(13) & "1"
+            SendText = "undo" & vbCr & "E" & vbCr & vbCr & "1"
             ' Ends the UNDO group, then an empty Enter repeats UNDO with "1". That takes back the
             ' whole group, including the LUPREC and QAFLAGS changes.
             send_Com(SendText)
@@ -1044,7 +1044,7 @@ GG:
             ' The group is ended only if "BE" was sent, so an UNDO End is never sent without a
             ' Begin.
             If Undo_CK = 1 Then
-                Undo_Text = "UNDO" & Chr(13) & "E"
+                Undo_Text = "UNDO" & vbCr & "E"
                 send_Com(Undo_Text)
             End If
             cancel1 = 1
@@ -1052,10 +1052,10 @@ GG:
 
 Err17:
             Beep()
-            Err17 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & Chr(13) &
+            Err17 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & vbCr &
                   "ご迷惑をおかけして申し訳ございません。エラー「17」", MsgBoxStyle.Question, "エラーが発生しました")
             ' An UNDO group that was begun is ended and taken back, as at the end of a run.
-            If Undo_CK = 1 Then send_Com("undo" & Chr(13) & "E" & Chr(13) & Chr(13) & "1")
+            If Undo_CK = 1 Then send_Com("undo" & vbCr & "E" & vbCr & vbCr & "1")
             cancel1 = 1
         End If
 
@@ -1103,7 +1103,7 @@ Err17:
 ' If no LIST follows LUPREC, control falls through into this message.
 Err18:
         Beep()
-        Err18 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & Chr(13) &
+        Err18 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & vbCr &
                   "ご迷惑をおかけして申し訳ございません。エラー「18」", MsgBoxStyle.Question, "エラーが発生しました")
 
         Exit Sub
@@ -1135,7 +1135,7 @@ Err18:
         Exit Sub
 Err19:
         Beep()
-        Err19 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & Chr(13) &
+        Err19 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & vbCr &
         "ご迷惑をおかけして申し訳ございません。エラー「19」", MsgBoxStyle.Question, "エラーが発生しました")
 
         Exit Sub
@@ -1151,7 +1151,7 @@ Err19:
 
 Err20:
         Beep()
-        Err20 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & Chr(13) &
+        Err20 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & vbCr &
                   "ご迷惑をおかけして申し訳ございません。エラー「20」", MsgBoxStyle.Question, "エラーが発生しました")
         Exit Sub
     End Sub
@@ -1165,7 +1165,7 @@ Err20:
 
 Err21:
         Beep()
-        Err21 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & Chr(13) &
+        Err21 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & vbCr &
                   "ご迷惑をおかけして申し訳ございません。エラー「21」", MsgBoxStyle.Question, "エラーが発生しました")
         Exit Sub
     End Sub
@@ -1180,7 +1180,7 @@ Err21:
 
 Err22:
         Beep()
-        Err22 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & Chr(13) &
+        Err22 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & vbCr &
                   "ご迷惑をおかけして申し訳ございません。エラー「22」", MsgBoxStyle.Question, "エラーが発生しました")
         Exit Sub
     End Sub
@@ -1213,7 +1213,7 @@ Err22:
 
 Err23:
         Beep()
-        Err23 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & Chr(13) &
+        Err23 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & vbCr &
                   "ご迷惑をおかけして申し訳ございません。エラー「23」", MsgBoxStyle.Question, "エラーが発生しました")
         Exit Sub
     End Sub
@@ -1228,7 +1228,7 @@ Err23:
 
 Err24:
         Beep()
-        Err24 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & Chr(13) &
+        Err24 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & vbCr &
                   "ご迷惑をおかけして申し訳ございません。エラー「24」", MsgBoxStyle.Question, "エラーが発生しました")
         Exit Sub
     End Sub
@@ -1242,7 +1242,7 @@ Err24:
 
 Err25:
         Beep()
-        Err25 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & Chr(13) &
+        Err25 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & vbCr &
                   "ご迷惑をおかけして申し訳ございません。エラー「25」", MsgBoxStyle.Question, "エラーが発生しました")
         Exit Sub
     End Sub
@@ -1257,7 +1257,7 @@ Err25:
 
 Err39:
         Beep()
-        Err39 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & Chr(13) &
+        Err39 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & vbCr &
                   "ご迷惑をおかけして申し訳ございません。エラー「39」", MsgBoxStyle.Question, "エラーが発生しました")
         Exit Sub
     End Sub
@@ -1265,7 +1265,7 @@ Err39:
 
     Sub Ext_UCS_Line()
         Dim Cblank As String
-        If Form_main.Chk_Ext_ketu.CheckState = 0 Then Cblank = Chr(9) Else Cblank = ","
+        If Form_main.Chk_Ext_ketu.CheckState = CheckState.Unchecked Then Cblank = vbTab Else Cblank = ","
         Dim Cols As Long
         Dim List_Txt As String
         Dim Nam_Buf, Num_Buf As String
@@ -1297,7 +1297,7 @@ Err39:
             Num_Buf = Trim(HenArr(1)) & Cblank & Trim(HenArr(2)) & Cblank & XYZBuf
 
             ' リスト出力
-            LeNam = Nam_Buf & Chr(9) & Num_Buf
+            LeNam = Nam_Buf & vbTab & Num_Buf
             Lst_DataList.Add(LeNam)
 
         Next
@@ -1305,7 +1305,7 @@ Err39:
 
 Err26:
         Beep()
-        Err26 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & Chr(13) &
+        Err26 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & vbCr &
                   "ご迷惑をおかけして申し訳ございません。エラー「26」", MsgBoxStyle.Question, "エラーが発生しました")
         Exit Sub
 
@@ -1314,7 +1314,7 @@ Err26:
     'LWPOLYLINE 軸方向に水平及び文字列の番地がONの場合(Z方向は表示されない)
     Sub Ext_UCS_Poly()
         Dim Cblank As String
-        If Form_main.Chk_Ext_ketu.CheckState = 0 Then Cblank = Chr(9) Else Cblank = ","
+        If Form_main.Chk_Ext_ketu.CheckState = CheckState.Unchecked Then Cblank = vbTab Else Cblank = ","
         Dim Cols, Rows As Long
 
         Err27 = 0
@@ -1341,7 +1341,7 @@ Err26:
                 List_base = InStr(LeNam, " ")
                 XYZBuf = Trim(Left(LeNam, List_base - 1))
                 If InStr(XYZBuf, ",") = 0 And Not IsNumeric(XYZBuf) Then XYZBuf = Val(XYZBuf)
-                Nam_Buf = Trim(HeiPkt_Arr(1)) & Cblank & Trim(HeiPkt_Arr(2)) & Cblank & XYZBuf & Chr(9)
+                Nam_Buf = Trim(HeiPkt_Arr(1)) & Cblank & Trim(HeiPkt_Arr(2)) & Cblank & XYZBuf & vbTab
 
                 ' リストを追加する。
                 ColSum = ColSum & Nam_Buf
@@ -1355,7 +1355,7 @@ Err26:
 
 Err27:
         Beep()
-        Err27 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & Chr(13) &
+        Err27 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & vbCr &
           "ご迷惑をおかけして申し訳ございません。エラー「27」", MsgBoxStyle.Question, "エラーが発生しました")
         Exit Sub
     End Sub
@@ -1363,7 +1363,7 @@ Err27:
     'POLYLINE　軸方向に水平及び文字列の番地がONの場合(Z方向は表示されない)
     Sub Ext_UCS_3DPoly()
         Dim Cblank As String
-        If Form_main.Chk_Ext_ketu.CheckState = 0 Then Cblank = Chr(9) Else Cblank = ","
+        If Form_main.Chk_Ext_ketu.CheckState = CheckState.Unchecked Then Cblank = vbTab Else Cblank = ","
         Dim Cols, Rows As Long
 
         Err28 = 0
@@ -1391,7 +1391,7 @@ Err27:
                 List_base = InStr(LeNam, " ")
                 XYZBuf = Trim(Left(LeNam, List_base - 1))
                 If InStr(XYZBuf, ",") = 0 And Not IsNumeric(XYZBuf) Then XYZBuf = Val(XYZBuf)
-                Nam_Buf = Trim(HeiPkt_Arr(1)) & Cblank & Trim(HeiPkt_Arr(2)) & Cblank & XYZBuf & Chr(9)
+                Nam_Buf = Trim(HeiPkt_Arr(1)) & Cblank & Trim(HeiPkt_Arr(2)) & Cblank & XYZBuf & vbTab
 
                 ' リストを追加する。
                 ColSum = ColSum & Nam_Buf
@@ -1402,7 +1402,7 @@ Err27:
         Exit Sub
 Err28:
         Beep()
-        Err28 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & Chr(13) &
+        Err28 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & vbCr &
                   "ご迷惑をおかけして申し訳ございません。エラー「28」", MsgBoxStyle.Question, "エラーが発生しました")
         Exit Sub
     End Sub
@@ -1417,7 +1417,7 @@ Err28:
 
 Err29:
         Beep()
-        Err29 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & Chr(13) &
+        Err29 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & vbCr &
                   "ご迷惑をおかけして申し訳ございません。エラー「29」", MsgBoxStyle.Question, "エラーが発生しました")
         Exit Sub
     End Sub
@@ -1425,7 +1425,7 @@ Err29:
     ' TEXTの座標
     Sub Ext_UCS_TEXT()
         Dim Cblank As String
-        If Form_main.Chk_Ext_ketu.CheckState = 0 Then Cblank = Chr(9) Else Cblank = ","
+        If Form_main.Chk_Ext_ketu.CheckState = CheckState.Unchecked Then Cblank = vbTab Else Cblank = ","
         Dim Cols As Long
         Dim Nam_Buf As String
         Dim List_base As Long
@@ -1461,7 +1461,7 @@ Err29:
 
 Err30:
         Beep()
-        Err30 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & Chr(13) &
+        Err30 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & vbCr &
                   "ご迷惑をおかけして申し訳ございません。エラー「30」", MsgBoxStyle.Question, "エラーが発生しました")
         Exit Sub
 
@@ -1477,7 +1477,7 @@ Err30:
 
 Err31:
         Beep()
-        Err31 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & Chr(13) &
+        Err31 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & vbCr &
                   "ご迷惑をおかけして申し訳ございません。エラー「31」", MsgBoxStyle.Question, "エラーが発生しました")
         Exit Sub
 
@@ -1493,7 +1493,7 @@ Err31:
 
 Err32:
         Beep()
-        Err32 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & Chr(13) &
+        Err32 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & vbCr &
                   "ご迷惑をおかけして申し訳ございません。エラー「32」", MsgBoxStyle.Question, "エラーが発生しました")
         Exit Sub
     End Sub
@@ -1508,7 +1508,7 @@ Err32:
 
 Err33:
         Beep()
-        Err33 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & Chr(13) &
+        Err33 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & vbCr &
                   "ご迷惑をおかけして申し訳ございません。エラー「33」", MsgBoxStyle.Question, "エラーが発生しました")
         Exit Sub
     End Sub
@@ -1521,7 +1521,7 @@ Err33:
 
 Err34:
         Beep()
-        Err34 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & Chr(13) &
+        Err34 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & vbCr &
                   "ご迷惑をおかけして申し訳ございません。エラー「34」", MsgBoxStyle.Question, "エラーが発生しました")
         Exit Sub
     End Sub
@@ -1535,7 +1535,7 @@ Err34:
 
 Err35:
         Beep()
-        Err35 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & Chr(13) &
+        Err35 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & vbCr &
                   "ご迷惑をおかけして申し訳ございません。エラー「35」", MsgBoxStyle.Question, "エラーが発生しました")
         Exit Sub
     End Sub
@@ -1550,7 +1550,7 @@ Err35:
 
 Err36:
         Beep()
-        Err36 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & Chr(13) &
+        Err36 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & vbCr &
                   "ご迷惑をおかけして申し訳ございません。エラー「36」", MsgBoxStyle.Question, "エラーが発生しました")
         Exit Sub
 
@@ -1582,7 +1582,7 @@ Err36:
 
 Err37:
         Beep()
-        Err37 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & Chr(13) &
+        Err37 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & vbCr &
                   "ご迷惑をおかけして申し訳ございません。エラー「37」", MsgBoxStyle.Question, "エラーが発生しました")
         Exit Sub
     End Sub
@@ -1596,7 +1596,7 @@ Err37:
 
 Err38:
         Beep()
-        Err38 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & Chr(13) &
+        Err38 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & vbCr &
                   "ご迷惑をおかけして申し訳ございません。エラー「38」", MsgBoxStyle.Question, "エラーが発生しました")
         Exit Sub
     End Sub
@@ -1624,7 +1624,7 @@ Err38:
                 change_text()
             End If
             For Row1 = 0 To Lst_DataList.Count - 1 Step 1
-                Valstr = Split(Lst_DataList(Row1), Chr(9))
+                Valstr = Split(Lst_DataList(Row1), vbTab)
                 ' ColQty is the last column index this entry needs.
                 ColQty = Col2 + UBound(Valstr, 1)
                 If ColQty < .ColumnCount Then
@@ -1655,7 +1655,7 @@ Err38:
         Exit Sub
 Err40:
         Beep()
-        Err40 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & Chr(13) &
+        Err40 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & vbCr &
                   "ご迷惑をおかけして申し訳ございません。エラー「40」", MsgBoxStyle.Question, "エラーが発生しました")
         Exit Sub
 
@@ -1685,7 +1685,7 @@ Err40:
                 change_text()
             End If
             For Col1 = 0 To Lst_DataList.Count - 1 Step 1
-                Valstr = Split(Lst_DataList(Col1), Chr(9))
+                Valstr = Split(Lst_DataList(Col1), vbTab)
                 RowQty = Row2 + UBound(Valstr, 1)
                 If RowQty < .RowCount Then
                     RowQty = .RowCount
@@ -1712,7 +1712,7 @@ Err40:
         Exit Sub
 Err41:
         Beep()
-        Err41 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & Chr(13) &
+        Err41 = MsgBox("予期せぬエラーが発生しました、データの取得を中断します。" & vbCr &
                   "ご迷惑をおかけして申し訳ございません。エラー「41」", MsgBoxStyle.Question, "エラーが発生しました")
         Exit Sub
     End Sub
@@ -1818,7 +1818,7 @@ Err41:
                 End If
                 ' \P paragraph breaks become tabs. Col_TEXT_Cel and Row_TEXT_Cel split on tabs, so
                 ' each paragraph lands in its own cell.
-                Valsum = Replace(Valsum, "\P", Chr(9))
+                Valsum = Replace(Valsum, "\P", vbTab)
                 Valsum = Replace(Valsum, "\A0", "")         '\Aは文字のレイアウト設定に関連「mtextの申し送り」を参照　\A0:Bottom,\A1:Center\\A2:Top
                 Valsum = Replace(Valsum, "\A1", "")         '  \Aは文字のレイアウト設定に関連するコード
                 Valsum = Replace(Valsum, "\A2", "")
@@ -1831,7 +1831,7 @@ Err41:
                 ' A doubled backslash is turned into "/" here, before the general removal below,
                 ' so a literal backslash is not taken as the start of a code.
                 Valsum = Replace(Valsum, "\\", "/")
-                Valsum = Replace(Valsum, "\~", Chr(9))      ' Tab
+                Valsum = Replace(Valsum, "\~", vbTab)      ' Tab
                 Valsum = Replace(Valsum, "\L", "")          ' 左線
                 Valsum = Replace(Valsum, "\l", "")          ' 左線終了コード
                 Valsum = Replace(Valsum, "\O", "")          '上線
@@ -1884,7 +1884,7 @@ Err41:
         Exit Sub
 Err42:
         Beep()
-        Err42 = MsgBox("書式コード除去中にエラーが発生しました、書式コードには制限があります「ヘルプ」で確認してください。データの取得を中断します。" & Chr(13) &
+        Err42 = MsgBox("書式コード除去中にエラーが発生しました、書式コードには制限があります「ヘルプ」で確認してください。データの取得を中断します。" & vbCr &
                   "ご迷惑をおかけして申し訳ございません。エラー「42」", MsgBoxStyle.Question, "エラーが発生しました")
         Exit Sub
     End Sub
@@ -1928,7 +1928,7 @@ Err42:
     ''' </summary>
     Private Sub SpUCS_XYZ(TargetName As String, SplitName1 As String, SplitName2 As String)
         Dim Cblank As String
-        If Form_main.Chk_Ext_ketu.CheckState = 0 Then Cblank = Chr(9) Else Cblank = ","
+        If Form_main.Chk_Ext_ketu.CheckState = CheckState.Unchecked Then Cblank = vbTab Else Cblank = ","
         Dim Cols As Long
         Dim ArrBuf(), BufList() As String
         Dim List_Txt As String

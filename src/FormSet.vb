@@ -418,25 +418,25 @@ Module FormSet
     Public Sub Chk_Text_All()
 
         With Form_main
-            .Chk_Form_Text.CheckState = 1
-            .Chk_Form_MText.CheckState = 1
-            .Chk_Form_cood.CheckState = 1
-            .Chk_Form_name.CheckState = 1
-            .Chk_Form_atai.CheckState = 1
-            .Chk_Ext_hyou.CheckState = 1
-            .Chk_Form_MLeader.CheckState = 1
+            .Chk_Form_Text.CheckState = CheckState.Checked
+            .Chk_Form_MText.CheckState = CheckState.Checked
+            .Chk_Form_cood.CheckState = CheckState.Checked
+            .Chk_Form_name.CheckState = CheckState.Checked
+            .Chk_Form_atai.CheckState = CheckState.Checked
+            .Chk_Ext_hyou.CheckState = CheckState.Checked
+            .Chk_Form_MLeader.CheckState = CheckState.Checked
         End With
     End Sub
     Public Sub Un_Chk_Text_All()
 
         With Form_main
-            .Chk_Form_Text.CheckState = 0
-            .Chk_Form_MText.CheckState = 0
-            .Chk_Form_cood.CheckState = 0
-            .Chk_Form_name.CheckState = 0
-            .Chk_Form_atai.CheckState = 0
-            .Chk_Ext_hyou.CheckState = 0
-            .Chk_Form_MLeader.CheckState = 0
+            .Chk_Form_Text.CheckState = CheckState.Unchecked
+            .Chk_Form_MText.CheckState = CheckState.Unchecked
+            .Chk_Form_cood.CheckState = CheckState.Unchecked
+            .Chk_Form_name.CheckState = CheckState.Unchecked
+            .Chk_Form_atai.CheckState = CheckState.Unchecked
+            .Chk_Ext_hyou.CheckState = CheckState.Unchecked
+            .Chk_Form_MLeader.CheckState = CheckState.Unchecked
         End With
     End Sub
     ''' <summary>
@@ -445,28 +445,28 @@ Module FormSet
     Public Sub Chk_Leng_All()
 
         With Form_main
-            .Chk_leng_line.CheckState = 1
-            .Chk_leng_Poly.CheckState = 1
-            .Chk_leng_3Dpoly.CheckState = 1
-            .Chk_leng_circle.CheckState = 1
-            .Chk_leng_arc.CheckState = 1
-            .Chk_leng_ELLIPSE.CheckState = 1
-            .Chk_leng_SPLINE.CheckState = 1
-            .Chk_leng_REGION.CheckState = 1
+            .Chk_leng_line.CheckState = CheckState.Checked
+            .Chk_leng_Poly.CheckState = CheckState.Checked
+            .Chk_leng_3Dpoly.CheckState = CheckState.Checked
+            .Chk_leng_circle.CheckState = CheckState.Checked
+            .Chk_leng_arc.CheckState = CheckState.Checked
+            .Chk_leng_ELLIPSE.CheckState = CheckState.Checked
+            .Chk_leng_SPLINE.CheckState = CheckState.Checked
+            .Chk_leng_REGION.CheckState = CheckState.Checked
 
         End With
     End Sub
     Public Sub Un_Chk_Leng_All()
 
         With Form_main
-            .Chk_leng_line.CheckState = 0
-            .Chk_leng_Poly.CheckState = 0
-            .Chk_leng_3Dpoly.CheckState = 0
-            .Chk_leng_circle.CheckState = 0
-            .Chk_leng_arc.CheckState = 0
-            .Chk_leng_ELLIPSE.CheckState = 0
-            .Chk_leng_SPLINE.CheckState = 0
-            .Chk_leng_REGION.CheckState = 0
+            .Chk_leng_line.CheckState = CheckState.Unchecked
+            .Chk_leng_Poly.CheckState = CheckState.Unchecked
+            .Chk_leng_3Dpoly.CheckState = CheckState.Unchecked
+            .Chk_leng_circle.CheckState = CheckState.Unchecked
+            .Chk_leng_arc.CheckState = CheckState.Unchecked
+            .Chk_leng_ELLIPSE.CheckState = CheckState.Unchecked
+            .Chk_leng_SPLINE.CheckState = CheckState.Unchecked
+            .Chk_leng_REGION.CheckState = CheckState.Unchecked
 
         End With
     End Sub
@@ -476,27 +476,27 @@ Module FormSet
     Public Sub Chk_XYZ_All()
 
         With Form_main
-            .Chk_XYZ_Line.CheckState = 1
-            .Chk_XYZ_Poly.CheckState = 1
-            .Chk_XYZ_3DPoly.CheckState = 1
-            .Chk_XYZ_Point.CheckState = 1
-            .Chk_XYZ_Text.CheckState = 1
-            .Chk_XYZ_Mtext.CheckState = 1
-            .Chk_XYZ_Block.CheckState = 1
-            .Chk_XYZ_circle.CheckState = 1
+            .Chk_XYZ_Line.CheckState = CheckState.Checked
+            .Chk_XYZ_Poly.CheckState = CheckState.Checked
+            .Chk_XYZ_3DPoly.CheckState = CheckState.Checked
+            .Chk_XYZ_Point.CheckState = CheckState.Checked
+            .Chk_XYZ_Text.CheckState = CheckState.Checked
+            .Chk_XYZ_Mtext.CheckState = CheckState.Checked
+            .Chk_XYZ_Block.CheckState = CheckState.Checked
+            .Chk_XYZ_circle.CheckState = CheckState.Checked
         End With
     End Sub
     Public Sub Un_Chk_XYZ_All()
 
         With Form_main
-            .Chk_XYZ_Line.CheckState = 0
-            .Chk_XYZ_Poly.CheckState = 0
-            .Chk_XYZ_3DPoly.CheckState = 0
-            .Chk_XYZ_Point.CheckState = 0
-            .Chk_XYZ_Text.CheckState = 0
-            .Chk_XYZ_Mtext.CheckState = 0
-            .Chk_XYZ_Block.CheckState = 0
-            .Chk_XYZ_circle.CheckState = 0
+            .Chk_XYZ_Line.CheckState = CheckState.Unchecked
+            .Chk_XYZ_Poly.CheckState = CheckState.Unchecked
+            .Chk_XYZ_3DPoly.CheckState = CheckState.Unchecked
+            .Chk_XYZ_Point.CheckState = CheckState.Unchecked
+            .Chk_XYZ_Text.CheckState = CheckState.Unchecked
+            .Chk_XYZ_Mtext.CheckState = CheckState.Unchecked
+            .Chk_XYZ_Block.CheckState = CheckState.Unchecked
+            .Chk_XYZ_circle.CheckState = CheckState.Unchecked
         End With
     End Sub
     ''' <summary>
@@ -505,21 +505,21 @@ Module FormSet
     Public Sub Chk_Aria_All()
 
         With Form_main
-            .Fra_AREA_Poly.CheckState = 1
-            .Fra_AREA_3DPoly.CheckState = 1
-            .Fra_AREA_REGION.CheckState = 1
-            .Fra_AREA_circle.CheckState = 1
-            .Fra_AREA_ELLIPSE.CheckState = 1
+            .Fra_AREA_Poly.CheckState = CheckState.Checked
+            .Fra_AREA_3DPoly.CheckState = CheckState.Checked
+            .Fra_AREA_REGION.CheckState = CheckState.Checked
+            .Fra_AREA_circle.CheckState = CheckState.Checked
+            .Fra_AREA_ELLIPSE.CheckState = CheckState.Checked
         End With
     End Sub
     Public Sub Un_Chk_Aria_All()
 
         With Form_main
-            .Fra_AREA_Poly.CheckState = 0
-            .Fra_AREA_3DPoly.CheckState = 0
-            .Fra_AREA_REGION.CheckState = 0
-            .Fra_AREA_circle.CheckState = 0
-            .Fra_AREA_ELLIPSE.CheckState = 0
+            .Fra_AREA_Poly.CheckState = CheckState.Unchecked
+            .Fra_AREA_3DPoly.CheckState = CheckState.Unchecked
+            .Fra_AREA_REGION.CheckState = CheckState.Unchecked
+            .Fra_AREA_circle.CheckState = CheckState.Unchecked
+            .Fra_AREA_ELLIPSE.CheckState = CheckState.Unchecked
         End With
     End Sub
 

@@ -257,7 +257,7 @@ ERRend:
         On Error GoTo ERRend
 
 
-        If Form_main.Chk_Ext_Zuketu.CheckState = 0 Then
+        If Form_main.Chk_Ext_Zuketu.CheckState = CheckState.Unchecked Then
             StrSepchar = vbTab
         Else
             StrSepchar = ","
