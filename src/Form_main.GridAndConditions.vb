@@ -88,6 +88,14 @@ Partial Class Form_main
 
     End Sub
 
+    ' The clipboard text split into lines at CrLf. A trailing CrLf, as copied grid text usually
+    ' has, would give one extra empty element; it is dropped.
+    Private Function Clip_Lines(ByVal Copytext As String) As String()
+        Dim Lines() As String = Split(Copytext, vbCrLf)
+        If UBound(Lines) > 0 And Lines(UBound(Lines)) = "" Then ReDim Preserve Lines(UBound(Lines) - 1)
+        Return Lines
+    End Function
+
     '   ▼貼付
     Sub GridPast(ByVal Grid As DataGridView)
 
@@ -112,12 +120,10 @@ Partial Class Form_main
             Y = .CurrentCell.ColumnIndex
 
             '行区切りで分けた文字列を行配列に格納
-            Dim Cpy_GYO_Array() As String = Split(Copytext, vbCrLf)
+            ' For "a<TAB>b<CR><LF>c<TAB>d<CR><LF>" 2 lines come back, so the grid grows to 2 rows
+            ' from X and the row below the pasted block keeps its values.
+            Dim Cpy_GYO_Array() As String = Clip_Lines(Copytext)
 
-            ' A trailing CrLf, as copied grid text usually has, gives one extra empty element, which
-            ' is dropped. For "a<TAB>b<CR><LF>c<TAB>d<CR><LF>" 2 elements stay, so the grid grows
-            ' to 2 rows from X and the row below the pasted block keeps its values.
-            If UBound(Cpy_GYO_Array) > 0 And Cpy_GYO_Array(UBound(Cpy_GYO_Array)) = "" Then ReDim Preserve Cpy_GYO_Array(UBound(Cpy_GYO_Array) - 1)
             Dim Cpy_GYO_MAX As Integer = Cpy_GYO_Array.Length   'クリップボード行数
 
             '当該行数に不足がある場合は、行数追加
@@ -196,9 +202,7 @@ Partial Class Form_main
             startCol = .CurrentCell.ColumnIndex
 
 
-            Dim aryY() As String = Split(Copytext, vbCrLf)
-            ' As in GridPast, the empty element after a trailing CrLf is dropped.
-            If UBound(aryY) > 0 And aryY(UBound(aryY)) = "" Then ReDim Preserve aryY(UBound(aryY) - 1)
+            Dim aryY() As String = Clip_Lines(Copytext)
             Dim rows As Integer = aryY.Length
             If rowCount < startRow + rows Then Grid.RowCount = startRow + rows
 
@@ -269,9 +273,7 @@ Partial Class Form_main
             startCol = .CurrentCell.ColumnIndex
 
 
-            Dim aryY() As String = Split(Copytext, vbCrLf)
-            ' As in GridPast, the empty element after a trailing CrLf is dropped.
-            If UBound(aryY) > 0 And aryY(UBound(aryY)) = "" Then ReDim Preserve aryY(UBound(aryY) - 1)
+            Dim aryY() As String = Clip_Lines(Copytext)
             Dim rows As Integer = aryY.Length
             ' Each CrLf line fills one grid row from startRow down.
             If rowCount < startRow + rows Then Grid.RowCount = startRow + rows
